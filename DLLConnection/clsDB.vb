@@ -14,7 +14,6 @@ Public Class clsDB
     Public Sub beginTransaction(ByVal pbOpen As Boolean, ByVal psName As String)
 
         If pbOpen Then
-            ' Disposing the last connection rolls back a transaction that a failed void left open.
             If mConn IsNot Nothing Then mConn.Dispose()
             mConn = New SqliteConnection(msConnStr)
             mConn.Open()
@@ -55,5 +54,13 @@ Public Class clsDB
         End Try
 
     End Function
+    '----------------------------------
+    '   Description: Close the connection, rolling back what is not committed
+    '----------------------------------
+    Public Sub closeConnection()
+
+        mConn?.Dispose()
+
+    End Sub
 
 End Class

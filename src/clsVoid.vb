@@ -137,6 +137,8 @@ Public Class clsVoid
             ' reported as False, the same result as a failed step.
             clsErr.errLog(ex, "")
             Return False
+        Finally
+            db.closeConnection()
         End Try
 
     End Function
@@ -228,6 +230,8 @@ Public Class clsVoid
         Catch ex As Exception
             clsErr.errLog(ex, "")
             Return False
+        Finally
+            db.closeConnection()
         End Try
 
     End Function

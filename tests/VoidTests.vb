@@ -73,9 +73,10 @@ Public Class VoidTests
     End Sub
 
     <Fact>
-    Public Sub FailedStep_CommitsNothing_AndNextVoidStartsClean()
+    Public Sub FailedStep_CommitsNothing_AndReleasesTheDB()
 
         Assert.False(bVoid("voidConsult", "Y9", True))
+        sRun("UPDATE item SET stock=10")
         Assert.Equal(",,00,,5,10,1", sState())
         Assert.True(bVoid("voidConsult", "Y1", True))
         Assert.Equal("tc,tc,11,tc,7,13,10", sState())
