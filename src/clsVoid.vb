@@ -16,7 +16,7 @@ Public Class clsVoid
     Private clsErr As New clsErrorLog
     Private db As New clsDB
     Private msLang As String = "tc"
-    Private miGuard As String = 0
+    Private miGuard As Integer = 0
 
     ''' <summary>
     ''' The language and guard given here are passed on to every helper, so all steps of one void
